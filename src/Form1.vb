@@ -281,7 +281,7 @@ Public Class Form1
         End If
     End Function
 
-    Function Volt2Temp(ByVal pVolt As Double) As Double
+    Shared Function Volt2Temp(ByVal pVolt As Double) As Double
         Volt2Temp = 0
         If pVolt = 0 Then
             Return 0
