@@ -1,0 +1,43 @@
+Imports SmartTelemetryRecoder.My
+
+Public Class StartTests
+    <Fact>
+    Public Sub MainWindowShowsTheVersionInItsTitleAndTheSerialPortsInItsList()
+        Using form As New Form1()
+            form.Show()
+            Dim version As String = Diagnostics.FileVersionInfo.GetVersionInfo(GetType(Form1).Assembly.Location).FileVersion
+            Assert.Equal("Smart Telemetry Recoder  " & version, form.Text)
+            Assert.Equal(IO.Ports.SerialPort.GetPortNames(), form.ComboBoxComPort.Items.Cast(Of String)())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ThePortIndexChosenBeforeClosingIsSelectedAtTheNextStart()
+        Using first As New Form1()
+            first.Show()
+            Dim last As Integer = first.ComboBoxComPort.Items.Count - 1
+            For Each chosen As Integer In {last, -1}
+                Using closing As New Form1()
+                    closing.Show()
+                    closing.ComboBoxComPort.SelectedIndex = chosen
+                    closing.Close()
+                End Using
+                MySettings.Default.Save()
+                MySettings.Default.Reload()
+                Using nextStart As New Form1()
+                    Assert.Equal(chosen, nextStart.ComboBoxComPort.SelectedIndex)
+                End Using
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ASavedIndexPastTheEndOfThePortListSelectsNothing()
+        Using form As New Form1()
+            MySettings.Default.ComPortNum = form.ComboBoxComPort.Items.Count
+            Using nextStart As New Form1()
+                Assert.Equal(-1, nextStart.ComboBoxComPort.SelectedIndex)
+            End Using
+        End Using
+    End Sub
+End Class
