@@ -8,13 +8,14 @@ Public Class TelemetryDevice
     Private ReadOnly script As String = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs", "telemetry-device.sh"))
     Private ReadOnly folder As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
     Public ReadOnly Port As String = IO.Path.Combine(folder, "port")
+    Private ReadOnly device As String = IO.Path.Combine(folder, "device")
     Private ReadOnly pair As Process
 
     Public Sub New()
         IO.Directory.CreateDirectory(folder)
         pair = Run("start")
         Dim started As DateTime = DateTime.Now
-        While Not IO.File.Exists(Port) OrElse Not IO.File.Exists(IO.Path.Combine(folder, "device"))
+        While Not IO.File.Exists(Port) OrElse Not IO.File.Exists(device)
             If DateTime.Now - started > TimeSpan.FromSeconds(5) Then Throw New TimeoutException("socat made no pseudo-terminal pair")
             Threading.Thread.Sleep(20)
         End While
@@ -29,7 +30,7 @@ Public Class TelemetryDevice
     Private Function Run(arguments As String) As Process
         Dim start As New ProcessStartInfo("bash", "'" & script & "' " & arguments) With {.UseShellExecute = False}
         start.EnvironmentVariables("TELEMETRY_PORT") = Port
-        start.EnvironmentVariables("TELEMETRY_DEVICE") = IO.Path.Combine(folder, "device")
+        start.EnvironmentVariables("TELEMETRY_DEVICE") = device
         Return Process.Start(start)
     End Function
 

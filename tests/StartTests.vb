@@ -13,31 +13,26 @@ Public Class StartTests
 
     <Fact>
     Public Sub ThePortIndexChosenBeforeClosingIsSelectedAtTheNextStart()
-        Using first As New Form1()
-            first.Show()
-            Dim last As Integer = first.ComboBoxComPort.Items.Count - 1
-            For Each chosen As Integer In {last, -1}
-                Using closing As New Form1()
-                    closing.Show()
-                    closing.ComboBoxComPort.SelectedIndex = chosen
-                    closing.Close()
-                End Using
-                MySettings.Default.Save()
-                MySettings.Default.Reload()
-                Using nextStart As New Form1()
-                    Assert.Equal(chosen, nextStart.ComboBoxComPort.SelectedIndex)
-                End Using
-            Next
-        End Using
+        Dim last As Integer = IO.Ports.SerialPort.GetPortNames().Length - 1
+        For Each chosen As Integer In {last, -1}
+            Using closing As New Form1()
+                closing.Show()
+                closing.ComboBoxComPort.SelectedIndex = chosen
+                closing.Close()
+            End Using
+            MySettings.Default.Save()
+            MySettings.Default.Reload()
+            Using nextStart As New Form1()
+                Assert.Equal(chosen, nextStart.ComboBoxComPort.SelectedIndex)
+            End Using
+        Next
     End Sub
 
     <Fact>
     Public Sub ASavedIndexPastTheEndOfThePortListSelectsNothing()
-        Using form As New Form1()
-            MySettings.Default.ComPortNum = form.ComboBoxComPort.Items.Count
-            Using nextStart As New Form1()
-                Assert.Equal(-1, nextStart.ComboBoxComPort.SelectedIndex)
-            End Using
+        MySettings.Default.ComPortNum = IO.Ports.SerialPort.GetPortNames().Length
+        Using nextStart As New Form1()
+            Assert.Equal(-1, nextStart.ComboBoxComPort.SelectedIndex)
         End Using
     End Sub
 End Class
