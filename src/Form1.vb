@@ -41,8 +41,15 @@ Public Class Form1
 
     Private Sub ButtonOpen_Click(sender As Object, e As EventArgs) Handles ButtonOpen.Click
         If SerialPort1.IsOpen() = False Then
-            SerialPort1.PortName = ComboBoxComPort.Text
-            SerialPort1.Open()
+            ' No port named, or one that cannot be opened, is reported and leaves the buttons as
+            ' they are.
+            Try
+                SerialPort1.PortName = ComboBoxComPort.Text
+                SerialPort1.Open()
+            Catch ex As Exception
+                MsgBox(ex.Message)
+                Return
+            End Try
             OpenDB()
             ' Disabling Open prevents a second open while the port is in use.
             ButtonOpen.Enabled = False

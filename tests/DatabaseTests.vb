@@ -24,7 +24,7 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
-    Public Sub AMissingDatabaseFileIsReportedAndLeftClosed()
+    Public Sub AMissingDatabaseFileOrPortIsReportedAndLeftClosed()
         Dim shown As New List(Of String)
         Using folder As New WorkFolder(withDatabase:=False), form As New Form1(), closer As New Timer()
             AddHandler closer.Tick,
@@ -37,6 +37,13 @@ Public Class DatabaseTests
                 End Sub
             closer.Interval = 100
             closer.Start()
+            form.Show()
+            form.ComboBoxComPort.SelectedIndex = -1
+            form.ButtonOpen.PerformClick()
+            Assert.Single(shown)
+            Assert.True(form.ButtonOpen.Enabled)
+            Assert.False(form.ButtonClose.Enabled)
+            shown.Clear()
             form.OpenDB()
             Assert.Equal({"DBファイルが見つかりません: loggerData.db"}, shown)
             Assert.Equal(0, form.GetSeq("run_no"))
