@@ -61,11 +61,14 @@ Public Class Form1
         ' Repeats until no buffered bytes remain, so several lines that arrive in one event are
         ' all handled.
         Do
-            If PanelRecive.BackColor = Color.Green Then
-                PanelRecive.BackColor = Color.Black
-            Else
-                PanelRecive.BackColor = Color.Green
-            End If
+            ' The handler runs off the UI thread, so the panel's colour is changed on the UI thread.
+            BeginInvoke(Sub()
+                            If PanelRecive.BackColor = Color.Green Then
+                                PanelRecive.BackColor = Color.Black
+                            Else
+                                PanelRecive.BackColor = Color.Green
+                            End If
+                        End Sub)
 
             ' A short or non-numeric line throws somewhere in here and is dropped silently by the
             ' outer Catch. The loop then goes on to the next line.

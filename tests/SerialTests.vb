@@ -98,6 +98,8 @@ Public Class SerialTests
 
     <Fact>
     Public Sub TheWindowShowsTheLastLineRunLapAndByteCount()
+        ' As under a debugger on Windows: a control touched off the UI thread throws.
+        Control.CheckForIllegalCrossThreadCalls = True
         Using folder As New WorkFolder(), form As Form1 = OpenedForm()
             Dim line As String = Telemetry(3, 100)
             device.Send(line)
