@@ -122,7 +122,7 @@ Public Class Form1
                 End If
             Catch ex As Exception
             End Try
-        Loop While (SerialPort1.BytesToRead > 0)
+        Loop While (SerialPort1.IsOpen AndAlso SerialPort1.BytesToRead > 0)
     End Sub
 
     ''' <summary>

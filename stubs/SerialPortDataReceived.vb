@@ -19,7 +19,7 @@ Partial Class Form1
                             Threading.Thread.Sleep(20)
                         End If
                     Catch ex As Exception
-                        ' The port was closed while the handler was reading from it.
+                        ' The port closed between IsOpen and BytesToRead, or the window is gone.
                     End Try
                 Loop
             End Sub)

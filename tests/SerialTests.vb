@@ -93,6 +93,9 @@ Public Class SerialTests
             Assert.True(form.ButtonOpen.Enabled)
             Assert.False(form.ButtonClose.Enabled)
             Assert.Equal(0, form.GetSeq("run_no"))
+            ' A DataReceived event that comes after Close, as when Close ends a blocked read.
+            Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+            form.GetType().GetMethod("SerialPort1_DataReceived", flags).Invoke(form, {form.SerialPort1, Nothing})
         End Using
     End Sub
 
