@@ -236,7 +236,7 @@ Public Class Form1
             DataReader = Command.ExecuteReader()
             DataReader.Read()
             If DataReader.HasRows Then
-                SeqNo = CInt((DataReader("value")).ToString())
+                SeqNo = CInt(DataReader("value"))
             Else
                 Command = _connection.CreateCommand
                 Command.CommandText = "insert into sys_id_seq values(@key, 1)"
