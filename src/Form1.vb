@@ -297,7 +297,6 @@ Public Class Form1
             Return 0
         End If
 
-        Volt2Temp = 0
         For index As Integer = 0 To v2t.v2tMap.Count - 1
             If pVolt > (v2t.v2tMap(index).volt) Then
                 Volt2Temp = v2t.v2tMap(index).temp
